@@ -109,7 +109,8 @@ Public Class ErrorProcesser
 
         'Catches all unhandled exceptions (in Thread Mode). Windows Forms throw several commonly ignorable exceptions on shutdown even in normal operation. Therefore, it is not recommended that you allow your application to continue execution after calling this method; instead terminate the application.
         Dim strErrorMessage As String = ""
-        strErrorMessage &= sender.ToString & Environment.NewLine & Environment.NewLine
+        ' Mono raises Application.ThreadException with sender Nothing, which gives an empty line here.
+        strErrorMessage &= Convert.ToString(sender) & Environment.NewLine & Environment.NewLine
         strErrorMessage &= Application.ProductVersion & Environment.NewLine & Environment.NewLine
 
         strErrorMessage &= "Open Forms: "
