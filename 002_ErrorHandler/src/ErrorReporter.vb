@@ -115,7 +115,12 @@ Public Class ErrorReporter
       strPath = strPath.Replace("<subject>", SubjectPreface & _strErrorMessage)
       strPath = strPath.Replace("<body>", BodyPreface & _strAdditionalInfo)
 
-      Process.Start(strPath)
+      ' Mono on Unix never reaches xdg-open when it shell-executes an address, so it is started by name.
+      If Environment.OSVersion.Platform = PlatformID.Unix Then
+        Process.Start("xdg-open", """" & strPath & """")
+      Else
+        Process.Start(strPath)
+      End If
 
       ' The form is TopMost, so minimizing keeps it from covering the page just opened.
       Me.WindowState = FormWindowState.Minimized
