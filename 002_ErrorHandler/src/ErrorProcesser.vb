@@ -49,8 +49,11 @@ Public Class ErrorProcesser
             ' stream is closed, and the path is only handed back once the file handle is released.
             Dim minidumpWasSaved As Boolean
 
-            ' generate path to write the minidump file to 
-            Dim strMiniDumpFile As String = System.IO.Path.ChangeExtension(System.IO.Path.GetTempFileName.ToString(), ".mdmp")
+            ' generate path to write the minidump file to; GetTempFileName reserves the name with an
+            ' empty .tmp file, which is deleted as only the .mdmp is kept
+            Dim strTempFile As String = System.IO.Path.GetTempFileName.ToString()
+            Dim strMiniDumpFile As String = System.IO.Path.ChangeExtension(strTempFile, ".mdmp")
+            System.IO.File.Delete(strTempFile)
 
             ' wrap the minidump file in using statement 
             'to ensure that it gets disposed of correctly
@@ -98,7 +101,8 @@ Public Class ErrorProcesser
         ' by the file write. A failed dump passes an empty path to the form.
         Dim strMiniDumpLocation As String = SaveMiniDump()
 
-        ShowErrorForm(strErrorMessage, strMiniDumpLocation, e.ToString)
+        ' Modal, so the window stays usable: the runtime ends the process once the handlers return.
+        ShowErrorForm(strErrorMessage, strMiniDumpLocation, CType(e.ExceptionObject, Exception).Message, True)
 
     End Sub
 
@@ -128,10 +132,11 @@ Public Class ErrorProcesser
 
     ''' <summary>
     ''' Show is non-modal and returns at once, so the handler finishes while the form is still open.
+    ''' ShowDialog, when blnModal is set, returns only once the form is closed.
     ''' </summary>
-    Private Shared Sub ShowErrorForm(ByVal strAdditionalInfo As String, ByVal strMiniDumpLocation As String, ByVal strErrorMessage As String)
+    Private Shared Sub ShowErrorForm(ByVal strAdditionalInfo As String, ByVal strMiniDumpLocation As String, ByVal strErrorMessage As String, Optional ByVal blnModal As Boolean = False)
         Dim form As New ErrorReporter(strAdditionalInfo, strMiniDumpLocation, strErrorMessage)
-        form.Show()
+        If blnModal Then form.ShowDialog() Else form.Show()
     End Sub
 
 #End Region

@@ -22,6 +22,7 @@ Public Class ErrorReporter
   Dim _strAdditionalInfo As String
   Dim _strMiniDumpLocation As String
   Dim _strErrorMessage As String
+  Dim _strBugReportPath As String
 
   Private Sub frmError_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
@@ -34,10 +35,11 @@ Public Class ErrorReporter
 
     lblErrorMessage.Text = _strErrorMessage
 
+    _strBugReportPath = BugReportPath
     If AddErrorAsSubject Then
-      ' Runs at load, before any Report Bug click reads BugReportPath. The change to this shared
-      ' field carries over to later dialogs.
-      BugReportPath = BugReportPath & "?subject=" & SubjectPreface & _strErrorMessage
+      ' Runs at load, before any Report Bug click reads the path. Only this dialog's copy gets the
+      ' subject; the shared BugReportPath stays as set for later dialogs.
+      _strBugReportPath = BugReportPath & "?subject=" & Uri.EscapeDataString(SubjectPreface & _strErrorMessage)
     End If
 
   End Sub
@@ -60,17 +62,25 @@ Public Class ErrorReporter
 
   Private Sub btnAdditionalInfo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAdditionalInfo.Click
 
-    'Copy the info to the clipboard
-    Clipboard.SetText(_strAdditionalInfo)
-    statuslblStatus.Text = "Additional error information copied to clipboard."
+    'Copy the info to the clipboard; Clipboard.SetText rejects an empty string
+    If _strAdditionalInfo = "" Then
+      statuslblStatus.Text = "No additional error information to copy."
+    Else
+      Clipboard.SetText(_strAdditionalInfo)
+      statuslblStatus.Text = "Additional error information copied to clipboard."
+    End If
 
   End Sub
 
   Private Sub btnMiniDump_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMiniDump.Click
 
-    'Copy the path to clipboard
-    Clipboard.SetText(_strMiniDumpLocation)
-    statuslblStatus.Text = "Path to MiniDump file copied to clipboard."
+    'Copy the path to clipboard; an empty path means no dump was saved
+    If _strMiniDumpLocation = "" Then
+      statuslblStatus.Text = "No MiniDump file was saved."
+    Else
+      Clipboard.SetText(_strMiniDumpLocation)
+      statuslblStatus.Text = "Path to MiniDump file copied to clipboard."
+    End If
 
   End Sub
 
@@ -109,11 +119,11 @@ Public Class ErrorReporter
     Else
 
       'Send the user to our bug tracker
-      Dim strPath As String = BugReportPath
-      ' BugReportPath may contain <subject> and <body> placeholders. Without them the path is
-      ' opened unchanged.
-      strPath = strPath.Replace("<subject>", SubjectPreface & _strErrorMessage)
-      strPath = strPath.Replace("<body>", BodyPreface & _strAdditionalInfo)
+      Dim strPath As String = _strBugReportPath
+      ' BugReportPath may contain <subject> and <body> placeholders, which take the escaped texts.
+      ' Without them the path is opened unchanged.
+      strPath = strPath.Replace("<subject>", Uri.EscapeDataString(SubjectPreface & _strErrorMessage))
+      strPath = strPath.Replace("<body>", Uri.EscapeDataString(BodyPreface & _strAdditionalInfo))
 
       ' Mono on Unix never reaches xdg-open when it shell-executes an address, so it is started by name.
       If Environment.OSVersion.Platform = PlatformID.Unix Then

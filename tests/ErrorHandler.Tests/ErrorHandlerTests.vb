@@ -122,19 +122,39 @@ Public Class ErrorHandlerTests
     End Sub
 
     <Fact>
-    Public Sub AppDomainExceptionOpensReporterThatCopiesTheMiniDumpPath()
+    Public Sub AppDomainExceptionKeepsReporterOpenAndCopiesTheMiniDumpPath()
         ErrorReporter.Message = "Plain message"
+        Dim dumpPath As String = Nothing
+        Dim status As String = Nothing
 
-        ErrorProcesser.UnhandledException(AppDomain.CurrentDomain, New UnhandledExceptionEventArgs(New InvalidOperationException("Lost"), False))
+        ' The runtime raises the event on the failing thread, which has no message loop, and ends
+        ' the process once the handlers return.
+        Dim worker As New Thread(Sub() ErrorProcesser.UnhandledException(AppDomain.CurrentDomain, New UnhandledExceptionEventArgs(New InvalidOperationException("Lost"), True)))
+        worker.Start()
+        WaitFor(Function() Application.OpenForms.OfType(Of ErrorReporter)().Any())
+        Dim reporter As ErrorReporter = Application.OpenForms.OfType(Of ErrorReporter)().Single()
+        Assert.False(worker.Join(1000), "The handler returned while the error window was open.")
 
-        Dim reporter As ErrorReporter = OpenReporter()
-        Assert.Equal("Plain message", FindControl(Of RichTextBox)(reporter, "richtextMessage").Text)
-
-        ClickButton(reporter, "btnMiniDump")
-        Dim dumpPath As String = Clipboard.GetText()
+        reporter.Invoke(Sub()
+                            Assert.Equal("Plain message", FindControl(Of RichTextBox)(reporter, "richtextMessage").Text)
+                            ClickButton(reporter, "btnMiniDump")
+                            dumpPath = Clipboard.GetText()
+                            status = StatusText(reporter)
+                            reporter.Close()
+                        End Sub)
+        Assert.True(worker.Join(10000), "The handler did not return when the error window closed.")
         Assert.EndsWith(".mdmp", dumpPath)
         Assert.Equal("MDMP", Text.Encoding.ASCII.GetString(File.ReadAllBytes(dumpPath), 0, 4))
-        Assert.Equal("Path to MiniDump file copied to clipboard.", StatusText(reporter))
+        Assert.Equal("Path to MiniDump file copied to clipboard.", status)
+
+        ' With no report and no dump (the dump failed), the copy buttons say so in the status bar.
+        Using emptyReporter As New ErrorReporter()
+            emptyReporter.Show()
+            ClickButton(emptyReporter, "btnAdditionalInfo")
+            Assert.Equal("No additional error information to copy.", StatusText(emptyReporter))
+            ClickButton(emptyReporter, "btnMiniDump")
+            Assert.Equal("No MiniDump file was saved.", StatusText(emptyReporter))
+        End Using
     End Sub
 
     <Fact>
@@ -172,7 +192,7 @@ Public Class ErrorHandlerTests
         ErrorReporter.SubjectPreface = "App: "
         ErrorReporter.BodyPreface = "Steps: "
 
-        Using reporter As New ErrorReporter("the report", "", "It broke")
+        Using reporter As New ErrorReporter("the report", "", "It broke & #2")
             reporter.Show()
             ClickButton(reporter, "btnBug")
             ' The window manager minimizes the window a moment after it is asked to.
@@ -180,15 +200,20 @@ Public Class ErrorHandlerTests
             Assert.Equal(FormWindowState.Minimized, reporter.WindowState)
         End Using
         WaitFor(Function() File.Exists(opened) AndAlso File.ReadAllText(opened).EndsWith(NL))
-        Assert.Equal("https://bugs.example/new?title=App: It broke&text=Steps: the report" & NL, File.ReadAllText(opened))
+        Assert.Equal("https://bugs.example/new?title=App%3A%20It%20broke%20%26%20%232&text=Steps%3A%20the%20report" & NL, File.ReadAllText(opened))
 
-        ' With AddErrorAsSubject the subject is appended to BugReportPath when the window loads.
+        ' With AddErrorAsSubject each window appends its own subject to BugReportPath when it loads.
         ErrorReporter.AddErrorAsSubject = True
         ErrorReporter.BugReportPath = "https://bugs.example/new"
-        Using reporter As New ErrorReporter("the report", "", "It broke")
-            reporter.Show()
-        End Using
-        Assert.Equal("https://bugs.example/new?subject=App: It broke", ErrorReporter.BugReportPath)
+        For Each errorMessage As String In {"First", "Second"}
+            File.Delete(opened)
+            Using reporter As New ErrorReporter("the report", "", errorMessage)
+                reporter.Show()
+                ClickButton(reporter, "btnBug")
+            End Using
+            WaitFor(Function() File.Exists(opened) AndAlso File.ReadAllText(opened).EndsWith(NL))
+            Assert.Equal("https://bugs.example/new?subject=App%3A%20" & errorMessage & NL, File.ReadAllText(opened))
+        Next
     End Sub
 
     <Fact>
