@@ -16,7 +16,7 @@ Public Class ErrorProcesser
        ByVal DumpType As MINIDUMP_TYPE, _
        ByVal ExceptionParam As IntPtr, _
        ByVal UserStreamParam As IntPtr, _
-       ByVal CallackParam As IntPtr) As Boolean
+       ByVal CallbackParam As IntPtr) As Boolean
 
 
     Private Enum MINIDUMP_TYPE
@@ -41,7 +41,7 @@ Public Class ErrorProcesser
     ''' Returns the path of the .mdmp file in the temp folder, or an empty string when
     ''' MiniDumpWriteDump reports failure, so callers can tell whether a dump exists.
     ''' </summary>
-    Private Shared Function SaveMiniDump()
+    Private Shared Function SaveMiniDump() As String
 
         ' grab a handle to the current process
         Using currentProcess As Process = Process.GetCurrentProcess()
@@ -51,7 +51,7 @@ Public Class ErrorProcesser
 
             ' generate path to write the minidump file to; GetTempFileName reserves the name with an
             ' empty .tmp file, which is deleted as only the .mdmp is kept
-            Dim strTempFile As String = System.IO.Path.GetTempFileName.ToString()
+            Dim strTempFile As String = System.IO.Path.GetTempFileName()
             Dim strMiniDumpFile As String = System.IO.Path.ChangeExtension(strTempFile, ".mdmp")
             System.IO.File.Delete(strTempFile)
 

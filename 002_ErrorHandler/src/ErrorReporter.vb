@@ -24,7 +24,7 @@ Public Class ErrorReporter
   Dim _strErrorMessage As String
   Dim _strBugReportPath As String
 
-  Private Sub frmError_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+  Private Sub ErrorReporter_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
     If IsRTF Then
       ' With IsRTF true, Message must be RTF markup, because the Rtf setter rejects invalid RTF.
